@@ -224,7 +224,7 @@ Public Class Getter
                     Dim v1 As String
                     For Each dr In dsMeta.Tables("Keys").Rows
                         Try
-                            v1 = "" & Rows.fncGetValue(DBStructureBuilder.StructureRow.StructureRowColumn.ColId, CInt(dr("colid")), DBStructureBuilder.StructureRow.StructureRowColumn.IsNullable, objTable.TableName)
+                            v1 = "" & Rows.fncGetValue(DBStructureBuilder.StructureRow.StructureRowColumn.ColId, CInt(dr("colid")), DBStructureBuilder.StructureRow.StructureRowColumn.AceptaNulo, objTable.TableName)
                             If v1.Trim.Length > 0 Then
                                 ' Only non-nullable key columns are marked. An empty v1 means no
                                 ' matching row for this table and colid, and is skipped.
