@@ -214,6 +214,10 @@ Public Class Getter
                     Next
                     cmd.CommandText = "SELECT TABLE_SCHEMA as basededatos, TABLE_NAME as nombretabla, COLUMN_NAME as name, COLUMN_TYPE as DeclaracionDeColumna, DATA_TYPE as tipo, ORDINAL_POSITION as colid, COLUMN_DEFAULT, IS_NULLABLE as isnullable, DATA_TYPE as tipo, CHARACTER_MAXIMUM_LENGTH as length, NUMERIC_PRECISION as prec, NUMERIC_SCALE as scale, COLUMN_KEY as EsClave   FROM `information_schema`.`COLUMNS` where COLUMN_KEY='PRI' AND TABLE_NAME = @tableName and TABLE_SCHEMA = @schema order by ordinal_position"
                     myDataAdapter.SelectCommand = cmd
+                    Try
+                        dsMeta.Tables("Keys").Rows.Clear()
+                    Catch ex As Exception
+                    End Try
                     myDataAdapter.Fill(dsMeta, "Keys")
 
                     ' Counts rows for all tables added so far, so this only fires when no column
