@@ -150,7 +150,7 @@ Public Class Getter
                             drRow = Rows.NewRow
 
 
-                            RaiseEvent AfterAddingRow(objTable.TableName, System.Convert.ToString(dr("name")))
+                            RaiseEvent BefforeAddingRow(objTable.TableName, System.Convert.ToString(dr("name")))
 
                             With drRow
                                 .Item(5) = dr("name")
