@@ -36,5 +36,11 @@ Public Class StructureTests
         Assert.Same(rows.Rows(1), rows.fncGetRow(StructureRow.StructureRowColumn.Esclave, "False", "TCliente"))
         Assert.Same(rows.Rows(0), rows.fncGetRow(StructureRow.StructureRowColumn.Esclave, "False", ""))
         Assert.Null(rows.fncGetRow(StructureRow.StructureRowColumn.Esclave, "True", "TCliente"))
+        ' Rows that leave the filter column unset are skipped, within one table and across all.
+        rows.Rows.Add("TCliente", "c2")
+        Assert.Equal("c2", CStr(rows.fncGetValue(StructureRow.StructureRowColumn.CodigoColumna, "c2", StructureRow.StructureRowColumn.CodigoColumna, "TCliente")))
+        Assert.Equal("c2", CStr(rows.fncGetValue(StructureRow.StructureRowColumn.CodigoColumna, "c2", StructureRow.StructureRowColumn.CodigoColumna, "")))
+        Assert.Same(rows.Rows(2), rows.fncGetRow(StructureRow.StructureRowColumn.CodigoColumna, "c2", "TCliente"))
+        Assert.Same(rows.Rows(2), rows.fncGetRow(StructureRow.StructureRowColumn.CodigoColumna, "c2", ""))
     End Sub
 End Class

@@ -111,13 +111,13 @@ Public Class StructureRow
             For Each objRow As System.Data.DataRow In Me.Rows
                 ' Item(0) is codigotabla, so argTableName is matched against the table code, not
                 ' against nombre.
-                If objRow.Item(0) = argTableName AndAlso objRow(argColumnFilter) = argObjValue Then
+                If objRow.Item(0) = argTableName AndAlso Not IsDBNull(objRow(argColumnFilter)) AndAlso objRow(argColumnFilter) = argObjValue Then
                     Return objRow(argColumn)
                 End If
             Next
         Else
             For Each objRow As System.Data.DataRow In Me.Rows
-                If objRow(argColumnFilter) = argObjValue Then
+                If Not IsDBNull(objRow(argColumnFilter)) AndAlso objRow(argColumnFilter) = argObjValue Then
                     Return objRow(argColumn)
                 End If
             Next
@@ -130,13 +130,13 @@ Public Class StructureRow
     Public Function fncGetRow(ByVal argColumnFilter As StructureRow.StructureRowColumn, ByVal argObjValue As Object, ByVal argCodigoTabla As String) As System.Data.DataRow
         If argCodigoTabla <> "" Then
             For Each objRow As System.Data.DataRow In Me.Rows
-                If objRow.Item(0) = argCodigoTabla AndAlso objRow(argColumnFilter) = argObjValue Then
+                If objRow.Item(0) = argCodigoTabla AndAlso Not IsDBNull(objRow(argColumnFilter)) AndAlso objRow(argColumnFilter) = argObjValue Then
                     Return objRow
                 End If
             Next
         Else
             For Each objRow As System.Data.DataRow In Me.Rows
-                If objRow(argColumnFilter) = argObjValue Then
+                If Not IsDBNull(objRow(argColumnFilter)) AndAlso objRow(argColumnFilter) = argObjValue Then
                     Return objRow
                 End If
             Next
