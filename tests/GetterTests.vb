@@ -39,6 +39,9 @@ Public Class GetterTests
         Assert.Equal(New Object() {"TCliente", "TCliente", "dbo", "cliente"}, getter.Tables.Rows(1).ItemArray)
         Assert.Equal({"TVenta.fecha", "TVenta.id", "TVenta.total", "TCliente.codigoTCliente", "TCliente.NOMBRE_CLIENTE", "TCliente.saldo"},
                      getter.Rows.Rows.Cast(Of DataRow).Select(Function(r) r("codigotabla") & "." & r("nombre")))
+        ' Built without a StructureRow, it gives TABLAS alone.
+        Dim tablesOnly As IGetter = New Getter(ConnectionString, New StructureTable)
+        Assert.Equal({tablesOnly.Tables}, tablesOnly.Obtain(ListOf("TCliente")).Tables.Cast(Of DataTable))
     End Sub
 
     <Fact>

@@ -262,8 +262,8 @@ Public Class Getter
         ' structure tables.
         dsMeta.Tables.Clear()
 
-        dsMeta.Tables.Add(Tables)
-        dsMeta.Tables.Add(Rows)
+        If (Not IsNothing(Tables)) Then dsMeta.Tables.Add(Tables)
+        If (Not IsNothing(Rows)) Then dsMeta.Tables.Add(Rows)
 
         Try
             objConnection.Close()
