@@ -85,6 +85,7 @@ Public Class Getter
             ' Every listed table starts with the same import flag.
             ret.Add(dr("Name")).CheckForImport = argAutoCheckForImport
         Next dr
+        objConnection.Close()
 
         Return ret
     End Function
@@ -223,6 +224,7 @@ Public Class Getter
                     ' Counts rows for all tables added so far, so this only fires when no column
                     ' has been added yet.
                     If Rows.Rows.Count = 0 Then
+                        objConnection.Close()
                         Throw New Exception("No tiene columnas que configurar")
                     End If
                     Dim v1 As String
@@ -249,6 +251,7 @@ Public Class Getter
                         Catch extr2 As Exception
                             ' Shows the message, then rethrows with the table name, which aborts
                             ' the whole Obtain call.
+                            objConnection.Close()
                             MsgBox("TABLA:" & objTable.TableName & " ERROR: " & extr2.Message)
                             Throw New Exception(objTable.TableName & ": " & extr2.Message)
                         End Try
