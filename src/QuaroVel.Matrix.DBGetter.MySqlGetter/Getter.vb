@@ -114,10 +114,10 @@ Public Class Getter
 
                 drTables = Tables.NewRow
 
-                drTables(0) = objTable.TableName
-                drTables(1) = objTable.TableName
-                ' Column 0 and column 1 both hold the table name, and column 2 is always "dbo".
-                drTables(2) = "dbo"
+                drTables(DBStructureBuilder.StructureTable.StructureTableColumn.codigotabla) = objTable.TableName
+                drTables(DBStructureBuilder.StructureTable.StructureTableColumn.nombre) = objTable.TableName
+                ' codigotabla and nombre both hold the table name, and propietario is always "dbo".
+                drTables(DBStructureBuilder.StructureTable.StructureTableColumn.propietario) = "dbo"
                 drTables("TableID") = fncTableID(objTable.TableName)
 
                 RaiseEvent BefforeAddingTable(objTable.TableName)
@@ -154,50 +154,50 @@ Public Class Getter
                             RaiseEvent BefforeAddingRow(objTable.TableName, System.Convert.ToString(dr("name")))
 
                             With drRow
-                                .Item(5) = dr("name")
-                                .Item(4) = False
-                                .Item(1) = dr("name")
-                                .Item(0) = objTable.TableName
+                                .Item(DBStructureBuilder.StructureRow.StructureRowColumn.Nombre) = dr("name")
+                                .Item(DBStructureBuilder.StructureRow.StructureRowColumn.Esclave) = False
+                                .Item(DBStructureBuilder.StructureRow.StructureRowColumn.CodigoColumna) = dr("name")
+                                .Item(DBStructureBuilder.StructureRow.StructureRowColumn.CodigoTabla) = objTable.TableName
                                 ' information_schema reports IS_NULLABLE as the text "YES" or
                                 ' "NO".
-                                .Item(13) = (dr("isnullable") = "YES")
+                                .Item(DBStructureBuilder.StructureRow.StructureRowColumn.AceptaNulo) = (dr("isnullable") = "YES")
 
                                 ' Scale, precision and length are NULL for types they do not apply
                                 ' to; those are stored as 0.
                                 If Not (dr("scale") Is DBNull.Value) Then
-                                    .Item(9) = dr("scale")
+                                    .Item(DBStructureBuilder.StructureRow.StructureRowColumn.Escala) = dr("scale")
                                 Else
-                                    .Item(9) = 0
+                                    .Item(DBStructureBuilder.StructureRow.StructureRowColumn.Escala) = 0
                                 End If
 
                                 If Not (dr("prec") Is DBNull.Value) Then
-                                    .Item(10) = dr("prec")
+                                    .Item(DBStructureBuilder.StructureRow.StructureRowColumn.Precision) = dr("prec")
                                 Else
-                                    .Item(10) = 0
+                                    .Item(DBStructureBuilder.StructureRow.StructureRowColumn.Precision) = 0
                                 End If
-                                .Item(7) = dr("tipo")
+                                .Item(DBStructureBuilder.StructureRow.StructureRowColumn.TipoSQL) = dr("tipo")
                                 If Not (dr("length") Is DBNull.Value) Then
-                                    .Item(11) = dr("length")
+                                    .Item(DBStructureBuilder.StructureRow.StructureRowColumn.Longitud) = dr("length")
                                 Else
-                                    .Item(11) = 0
+                                    .Item(DBStructureBuilder.StructureRow.StructureRowColumn.Longitud) = 0
                                 End If
-                                ' Zero-based position among this table's columns. Item 16 keeps
+                                ' Zero-based position among this table's columns. Colid keeps
                                 ' MySQL's one-based ORDINAL_POSITION.
-                                .Item(15) = i
-                                .Item(16) = CType(dr("colid"), Integer)
+                                .Item(DBStructureBuilder.StructureRow.StructureRowColumn.Orden) = i
+                                .Item(DBStructureBuilder.StructureRow.StructureRowColumn.Colid) = CType(dr("colid"), Integer)
                                 ' Every column starts as input-only; non-nullable key columns are
                                 ' switched to InputOutput below.
-                                .Item(17) = "ParameterDirection.Input"
-                                .Item(18) = "ParameterDirection.Input"
+                                .Item(DBStructureBuilder.StructureRow.StructureRowColumn.ProcedureInsertDirection) = "ParameterDirection.Input"
+                                .Item(DBStructureBuilder.StructureRow.StructureRowColumn.ProcedureUpdateDirection) = "ParameterDirection.Input"
 
-                                .Item(14) = ""
-                                .Item(12) = 0
-                                .Item(8) = ""
-                                .Item(20) = fncNombreVariablesJava1("" & dr("name"))
-                                .Item(21) = fncNombreVariablesJava2("" & dr("name"))
-                                .Item(22) = ( "" & dr("name")).ToLower
+                                .Item(DBStructureBuilder.StructureRow.StructureRowColumn.Formula) = ""
+                                .Item(DBStructureBuilder.StructureRow.StructureRowColumn.TipoDato) = 0
+                                .Item(DBStructureBuilder.StructureRow.StructureRowColumn.TipoPersonalisado) = ""
+                                .Item(DBStructureBuilder.StructureRow.StructureRowColumn.ExtraTextColumn1) = fncNombreVariablesJava1("" & dr("name"))
+                                .Item(DBStructureBuilder.StructureRow.StructureRowColumn.ExtraTextColumn2) = fncNombreVariablesJava2("" & dr("name"))
+                                .Item(DBStructureBuilder.StructureRow.StructureRowColumn.ExtraTextColumn3) = ( "" & dr("name")).ToLower
 
-                                .Item(23) = fncTableID("" & dr("NOMBRETABLA"))
+                                .Item(DBStructureBuilder.StructureRow.StructureRowColumn.ExtraTextColumn4) = fncTableID("" & dr("NOMBRETABLA"))
 
 
                                 ' Raised before Rows.Add, so a column whose Add fails has still
@@ -236,13 +236,13 @@ Public Class Getter
                                 ' matching row for this table and colid, and is skipped.
                                 If Not CBool(v1) Then
                                     Dim drRow As DataRow = Rows.fncGetRow(DBStructureBuilder.StructureRow.StructureRowColumn.ColId, CInt(dr("colid")), objTable.TableName)
-                                    drRow(4) = True
-                                    drRow(17) = "ParameterDirection.InputOutput"
-                                    drRow(18) = "ParameterDirection.InputOutput"
+                                    drRow(DBStructureBuilder.StructureRow.StructureRowColumn.Esclave) = True
+                                    drRow(DBStructureBuilder.StructureRow.StructureRowColumn.ProcedureInsertDirection) = "ParameterDirection.InputOutput"
+                                    drRow(DBStructureBuilder.StructureRow.StructureRowColumn.ProcedureUpdateDirection) = "ParameterDirection.InputOutput"
                                     ' Marking stops at the first key column named "codigo" plus
                                     ' the table name, compared case-insensitively, so key columns
                                     ' read after it stay unmarked.
-                                    If (drRow(5).ToLower = "codigo" & objTable.TableName.ToLower) Then
+                                    If (drRow(DBStructureBuilder.StructureRow.StructureRowColumn.Nombre).ToLower = "codigo" & objTable.TableName.ToLower) Then
                                         Exit For
                                     End If
                                 End If

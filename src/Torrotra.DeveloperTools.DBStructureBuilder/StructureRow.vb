@@ -109,9 +109,8 @@ Public Class StructureRow
         ' An empty argTableName searches the rows of every table.
         If argTableName <> "" Then
             For Each objRow As System.Data.DataRow In Me.Rows
-                ' Item(0) is codigotabla, so argTableName is matched against the table code, not
-                ' against nombre.
-                If objRow.Item(0) = argTableName AndAlso Not IsDBNull(objRow(argColumnFilter)) AndAlso objRow(argColumnFilter) = argObjValue Then
+                ' argTableName is matched against codigotabla, not against nombre.
+                If objRow.Item(StructureRowColumn.CodigoTabla) = argTableName AndAlso Not IsDBNull(objRow(argColumnFilter)) AndAlso objRow(argColumnFilter) = argObjValue Then
                     Return objRow(argColumn)
                 End If
             Next
@@ -130,7 +129,7 @@ Public Class StructureRow
     Public Function fncGetRow(ByVal argColumnFilter As StructureRow.StructureRowColumn, ByVal argObjValue As Object, ByVal argCodigoTabla As String) As System.Data.DataRow
         If argCodigoTabla <> "" Then
             For Each objRow As System.Data.DataRow In Me.Rows
-                If objRow.Item(0) = argCodigoTabla AndAlso Not IsDBNull(objRow(argColumnFilter)) AndAlso objRow(argColumnFilter) = argObjValue Then
+                If objRow.Item(StructureRowColumn.CodigoTabla) = argCodigoTabla AndAlso Not IsDBNull(objRow(argColumnFilter)) AndAlso objRow(argColumnFilter) = argObjValue Then
                     Return objRow
                 End If
             Next
