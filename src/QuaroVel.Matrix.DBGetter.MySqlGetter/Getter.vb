@@ -16,17 +16,13 @@ Public Class Getter
         Me.ConnectionString = "server=.;database=information_schema;user=root;password=;"
     End Sub
     Public Sub New(ByVal argConnectionString As String)
-        ' Assigns the default first, then overwrites it with the argument.
-        Me.ConnectionString = "server=.;database=information_schema;user=root;password=;"
         Me.ConnectionString = argConnectionString
     End Sub
     Public Sub New(ByVal argConnectionString As String, ByRef argTables As DBStructureBuilder.StructureTable)
-        Me.ConnectionString = "server=.;database=information_schema;user=root;password=;"
         Me.ConnectionString = argConnectionString
         Me.Tables = argTables
     End Sub
     Public Sub New(ByVal argConnectionString As String, ByRef argTables As DBStructureBuilder.StructureTable, ByRef argRows As DBStructureBuilder.StructureRow)
-        Me.ConnectionString = "server=.;database=information_schema;user=root;password=;"
         Me.ConnectionString = argConnectionString
         Me.Tables = argTables
         Me.Rows = argRows
