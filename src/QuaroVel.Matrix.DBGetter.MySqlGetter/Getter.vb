@@ -196,8 +196,8 @@ Public Class Getter
                                 .Item(DBStructureBuilder.StructureRow.StructureRowColumn.ExtraTextColumn4) = fncTableID("" & dr("NOMBRETABLA"))
 
 
-                                ' Raised before Rows.Add, so a column whose Add fails has still
-                                ' advanced i.
+                                ' Incremented before Rows.Add, so a column whose Add fails has
+                                ' still advanced i.
                                 i += 1
 
                             End With
@@ -223,14 +223,14 @@ Public Class Getter
                         objConnection.Close()
                         Throw New Exception("No tiene columnas que configurar")
                     End If
-                    Dim v1 As String
+                    Dim aceptaNulo As String
                     For Each dr In dsMeta.Tables("Keys").Rows
                         Try
-                            v1 = "" & Rows.fncGetValue(DBStructureBuilder.StructureRow.StructureRowColumn.ColId, CInt(dr("colid")), DBStructureBuilder.StructureRow.StructureRowColumn.AceptaNulo, objTable.TableName)
-                            If v1.Trim.Length > 0 Then
-                                ' Only non-nullable key columns are marked. An empty v1 means no
-                                ' matching row for this table and colid, and is skipped.
-                                If Not CBool(v1) Then
+                            aceptaNulo = "" & Rows.fncGetValue(DBStructureBuilder.StructureRow.StructureRowColumn.ColId, CInt(dr("colid")), DBStructureBuilder.StructureRow.StructureRowColumn.AceptaNulo, objTable.TableName)
+                            If aceptaNulo.Trim.Length > 0 Then
+                                ' Only non-nullable key columns are marked. An empty aceptaNulo
+                                ' means no matching row for this table and colid, and is skipped.
+                                If Not CBool(aceptaNulo) Then
                                     Dim drRow As DataRow = Rows.fncGetRow(DBStructureBuilder.StructureRow.StructureRowColumn.ColId, CInt(dr("colid")), objTable.TableName)
                                     drRow(DBStructureBuilder.StructureRow.StructureRowColumn.Esclave) = True
                                     drRow(DBStructureBuilder.StructureRow.StructureRowColumn.ProcedureInsertDirection) = "ParameterDirection.InputOutput"
