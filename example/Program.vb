@@ -21,7 +21,8 @@ Module Program
         For Each column As DataRow In getter.Rows.Rows
             Console.WriteLine("COLUMNA {0}.{1} {2} clave={3} nulo={4} escala={5} precision={6} longitud={7} java={8},{9},{10}",
                               column("codigotabla"), column("nombre"), column("tiposql"), column("esclave"), column("aceptanulo"),
-                              column("escala"), column("precision"), column("longitud"), column(20), column(21), column(22))
+                              column("escala"), column("precision"), column("longitud"),
+                              column("ExtraTextColumn1"), column("ExtraTextColumn2"), column("ExtraTextColumn3"))
         Next
         For Each table In tables
             Console.WriteLine(getter.PreProcessTemplate("class <!tabla.nombre.pascal!>Dao ' <!tabla.nombre.camel!>, <!autor!>", table.TableName, ""))

@@ -48,8 +48,7 @@ Public Class GetterTests
     Public Sub ColumnsTakeTypeSizesNullabilityOrderAndJavaNames()
         Dim getter = NewGetter()
         getter.Obtain(ListOf("TCliente"))
-        ' tiposql, escala, precision, longitud, aceptanulo, orden, colid, the three Java names, TableID
-        Dim values = Function(name As String) {7, 9, 10, 11, 13, 15, 16, 20, 21, 22, 23}.Select(Function(i) getter.Rows.fncGetRow(StructureRow.StructureRowColumn.Nombre, name, "TCliente")(i))
+        Dim values = Function(name As String) {"tiposql", "escala", "precision", "longitud", "aceptanulo", "orden", "colid", "ExtraTextColumn1", "ExtraTextColumn2", "ExtraTextColumn3", "ExtraTextColumn4"}.Select(Function(column) getter.Rows.fncGetRow(StructureRow.StructureRowColumn.Nombre, name, "TCliente")(column))
         Assert.Equal(New Object() {"varchar", 0L, 0L, 60L, 0S, 1L, 2L, "nombre_Cliente", "nombreCliente", "nombre_cliente", "cliente"}, values("NOMBRE_CLIENTE"))
         Assert.Equal(New Object() {"decimal", 2L, 10L, 0L, 1S, 2L, 3L, "saldo", "saldo", "saldo", "cliente"}, values("saldo"))
     End Sub
