@@ -474,12 +474,12 @@ Public Class Getter
     ''' "Orden_detalle", then "OrdenDetalle".
     ''' </summary>
     Private Function fncPascalCase(ByVal argNombreColumna As String) As String
-        Dim lcaseCol As String = fncPalabraTitulo(argNombreColumna)
+        Dim tituloCol As String = fncPalabraTitulo(argNombreColumna)
         Dim ret As String = ""
 
-        If InStr(lcaseCol, "_", vbTextCompare) > 0 Then
+        If InStr(tituloCol, "_", vbTextCompare) > 0 Then
             '' tiene guion del medio.
-            Dim arr As String() = lcaseCol.Split("_")
+            Dim arr As String() = tituloCol.Split("_")
             For Each item As String In arr
                 If ret = "" Then
                     ret = item
@@ -488,7 +488,7 @@ Public Class Getter
                 End If
             Next
         Else
-            ret = lcaseCol
+            ret = tituloCol
         End If
         Return ret
     End Function
